@@ -468,7 +468,7 @@ L4:     MsgBox("計算できません")
 
         Dim myminus As Integer
         'mydataの文字列がnullだったら''nullを返す
-        If mydata = "" Then
+        If CStr(mydata) = "" Then
             ma360 = ""
             Exit Function
         End If

@@ -412,11 +412,14 @@ Module acad_Tool
 #End Region
 
 #Region "DXF-Out Mode"
+    'DXFout_S から AutoCAD へ送るコマンド文字列
+    Public SendText As String
+
     Public Function DXFout_S(ByVal Ver As String, ByVal Opt As String, ByVal fig As Integer) As Integer
         Dim DXFpath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\MK_Autofile.dxf"
         ' Removing the previous export means a failed run cannot leave an old file for
         ' DxfExtract2.
-        File.Delete(DXFpath)
+        IO.File.Delete(DXFpath)
         ' The first call only waits. The export runs only when the second call returns 1.
         Call CommandWaited()
         If CommandWaited() = 1 Then
