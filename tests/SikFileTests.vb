@@ -38,12 +38,9 @@ Public Class SikFileTests
                    Dim main = Start(daysAgo:=1)
                    main.Text13.Text = "Ａ＋Ｂ"
                    main._Text23_0.Text = "5"
-                   main._Text23_1.Text = "6"
-                   main._Text23_9.Text = "7"
-                   Replies.Enqueue(path)
-                   main.Command23.PerformClick()
-                   IO.File.WriteAllLines(path, {"Ｂ=8", "メモ=9"}, New Text.UTF8Encoding(False))
                    main._Text23_1.Text = "0"
+                   main._Text23_9.Text = "7"
+                   IO.File.WriteAllLines(path, {"Ｂ=8", "メモ=9"}, New Text.UTF8Encoding(False))
                    Replies.Enqueue(path)
                    main.Command21.PerformClick()
                    Assert.Equal("Ａ＋Ｂ", main.Text13.Text)
