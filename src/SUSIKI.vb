@@ -41,8 +41,8 @@ Module susiki
         Dim ccc As String
         Dim ddd As Integer
         Dim 無 As String
-        ' Drops each "_" together with the text up to the first ")" after it, so subscripts are
-        ' shown but not calculated: "a_(1)+2" becomes "a+2".
+        ' Drops each "_" together with the text up to the first ")" after it, or to the end when
+        ' there is none, so subscripts are shown but not calculated: "a_(1)+2" becomes "a+2".
         While InStr(式, "_") <> 0
             iii = Len(式)
             aaa = InStr(式, "_")
@@ -51,6 +51,7 @@ Module susiki
             ddd = Len(ccc)
             Dim eee As Integer
             eee = InStr(ccc, ")")
+            If eee = 0 Then eee = ddd
             無 = Mid(ccc, eee + 1, ddd - eee + 1)
             式 = bbb & 無
         End While
@@ -276,16 +277,16 @@ L11:
                     End If
                 Next
             End If
-            ' An empty "()" at the end stops the conversion with a message, and the function
-            ' returns without a value.
-            If Right(ｻｲｽ開始, 2) = "()" Then
+            ' An empty "()" at the end, other than pi(), stops the conversion with a message, and
+            ' the function returns without a value.
+            If Right(ｻｲｽ開始, 2) = "()" And Right(ｻｲｽ開始, 4) <> "pi()" Then
                 MsgBox("求める角度の値を、-1 ～ 1 の範囲で指定して下さい。")
                 Exit Function
             End If
             If a(0) <> 0 And b(0) <> 0 Then
                 'sin初括弧が見つかって、対応する終括弧が見つかったとき
-                If Left(ｻｲｽ無, 1) = "a" And Right(ｻｲｽ開始, 2) <> "()" Then
-                    'Ｘの値が数式ではなく、数字のみの時、「度」を取得する
+                If Left(ｻｲｽ無, 1) = "a" And (Right(ｻｲｽ開始, 2) <> "()" Or Right(ｻｲｽ開始, 4) = "pi()") Then
+                    'Ｘの値（数式のときは計算した値）から「度」を取得する
                     'サイス開始から括弧手前までをサイス開始1に代入する
                     ｻｲｽ開始1 = Left(ｻｲｽ開始, a(0) - 1)
                     Dim q1 As Integer
@@ -296,10 +297,11 @@ L11:
                     ｻｲｽ終了1 = Mid(ｻｲｽ無, b(0) + 1, 終 - b(0))
                     ｻｲｽ = Left(ｻｲｽ無, 5)
                     Dim Ｘ As Double
-                    ' The inverse is computed only for a plain numeric argument. asin uses
+                    ' An argument that is not a plain number is calculated first. asin uses
                     ' atan(x/√(1-x²)); ±1 are set directly because the square root would be 0.
                     ' Example: x=0.5 gives atan(0.5/0.866)·RAD = 30. acos is 90 minus that angle,
                     ' so acos(0.5) gives 60.
+                    If Not IsNumeric(まとめ) Then まとめ = 数式(まとめ)
                     If IsNumeric(まとめ) Then
                         Ｘ = CDbl(まとめ)
                         If Left(ｻｲｽ, 4) = "asin" Then
@@ -339,12 +341,14 @@ L11:
 
                     Dim Ｘ As Double
                     Ｘ = deg(まとめ)
+                    ' The result is written without an exponent, which the tokenizer would split at
+                    ' its sign: cos(90°) gives "0", not "6.12323399573677E-17".
                     If Left(ｻｲｽ, 3) = "sin" Then
-                        まとめ = Math.Sin(Ｘ / RAD)
+                        まとめ = Format(Math.Sin(Ｘ / RAD), "0.###############")
                     ElseIf Left(ｻｲｽ, 3) = "cos" Then
-                        まとめ = Math.Cos(Ｘ / RAD)
+                        まとめ = Format(Math.Cos(Ｘ / RAD), "0.###############")
                     ElseIf Left(ｻｲｽ, 3) = "tan" Then
-                        まとめ = Math.Tan(Ｘ / RAD)
+                        まとめ = Format(Math.Tan(Ｘ / RAD), "0.###############")
                     End If
                 End If
             Else
@@ -532,7 +536,7 @@ L4:     MsgBox("計算できません")
 
     ''' <summary>
     ''' Builds CAD display text: "^(…)" becomes a stacked 0.7-height exponent and "_(…)" a stacked
-    ''' subscript, each running to the first ")" after it. Example: "x^(2)+1" gives
+    ''' subscript, each running to the first ")" after it, or to the end. Example: "x^(2)+1" gives
     ''' "x\A1;{\H0.7x;\S2^;}＋1".
     ''' </summary>
     Function 作図文字(ByRef 文字)
@@ -596,6 +600,7 @@ L4:     MsgBox("計算できません")
                     bbb(Len1) = 0
                 End If
             Next
+            If bbb(0) = 0 Then bbb(0) = Len(無) + 1
             If aaa(0) <> 0 And bbb(0) <> 0 Then
                 '100用
                 基 = Left(有, aaa(0) - 1)
@@ -651,6 +656,7 @@ L4:     MsgBox("計算できません")
                     sb1(Len1) = 0
                 End If
             Next
+            If sb1(0) = 0 Then sb1(0) = Len(mm1) + 1
             If sa1(0) <> 0 And sb1(0) <> 0 Then
                 '100用
                 ll1 = Left(異, sa1(0) - 1)
@@ -730,7 +736,7 @@ L4:     MsgBox("計算できません")
         Const e = "False"
         If myFileName = e Then Exit Sub
         ' From here any error jumps to the close below, which the normal path also passes through,
-        ' so file 1 is closed on both paths.
+        ' so file 1 is closed on both paths; after an error the message below is shown.
         On Error GoTo ERR_TEZUCHI
         FileOpen(1, myFileName, OpenMode.Output)
         PrintLine(1, "数式=" & Form1.Text13.Text)
@@ -747,6 +753,7 @@ L4:     MsgBox("計算できません")
 ERR_TEZUCHI:
         FileClose(1)
         myFileName = ""
+        If Err.Number <> 0 Then GoTo ERR_SYUDOU
         Exit Sub
 ERR_SYUDOU:
         MessageBox.Show("予期せぬエラーが発生しました、データ保存を中断します。" + Chr(13) + _

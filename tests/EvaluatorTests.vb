@@ -35,6 +35,7 @@ Public Class EvaluatorTests
                    Assert.Equal(9, Eval("｛1+2｝×3"))
                    Assert.Equal(6.28318530717958, Eval("2*π"), 12)
                    Assert.Equal(5, Eval("2_(1)+3"))
+                   Assert.Equal(2, Eval("2_(1"))
                    Assert.Equal(1234, Eval("1,234"))
                End Sub)
     End Sub
@@ -47,6 +48,10 @@ Public Class EvaluatorTests
                    Assert.Equal(1, Eval("tan(45°)"), 12)
                    Assert.Equal(0.5, Eval("sin(30°15'36"")"), 12)
                    Assert.Equal(1.5, Eval("sin(30°)+cos(60°)+2*sin(30°)-0.5"), 12)
+                   Assert.Equal(0, Eval("cos(90°)"), 12)
+                   Messages.Clear()
+                   Assert.Equal(Math.PI / 2, Eval("sin(30°)*pi()"), 12)
+                   Assert.Empty(Messages)
                    main.Option2.Checked = True
                    Assert.Equal(Math.Sin(30.26 / 57.2957795130823), Eval("sin(30°15'36"")"), 12)
                    CloseAll()
@@ -59,6 +64,7 @@ Public Class EvaluatorTests
                    Assert.Equal(30, Eval("sin^(-1)(0.5)"), 9)
                    Assert.Equal(60, Eval("cos^(-1)(0.5)"), 9)
                    Assert.Equal(45, Eval("tan^(-1)(1)"), 9)
+                   Assert.Equal(30, Eval("sin^(-1)(1/2)"), 9)
                    Assert.Equal(90, Eval("sin^(-1)(1)"), 9)
                    Assert.Equal(180, Eval("cos^(-1)(-1)"), 9)
                    Messages.Clear()
@@ -99,6 +105,8 @@ Public Class EvaluatorTests
                    Assert.Equal("x\A1;{\H0.7x;\S2^;}＋1", susiki.作図文字("x^(2)+1"))
                    Assert.Equal("x\A1;{\H0.7x;\S1#2;}", susiki.作図文字("x^(1/2)"))
                    Assert.Equal("a\A1;{\H0.7x;\S^1;}×√(2)", susiki.作図文字("a_(1)*sqrt(2)"))
+                   Assert.Equal("x\A1;{\H0.7x;\S2^;}", susiki.作図文字("x^(2"))
+                   Assert.Equal("a\A1;{\H0.7x;\S^1;}", susiki.作図文字("a_(1"))
                End Sub)
     End Sub
 

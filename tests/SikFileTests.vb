@@ -32,6 +32,19 @@ Public Class SikFileTests
     End Sub
 
     <Fact>
+    Public Sub SaveThatCannotBeWrittenSaysSo()
+        Ui.Run(Sub()
+                   Dim main = Start(daysAgo:=1)
+                   main.Text13.Text = "Ａ＋Ｂ"
+                   Messages.Clear()
+                   Replies.Enqueue("/proc/床面積.sik")
+                   main.Command23.PerformClick()
+                   Assert.Equal({"予期せぬエラーが発生しました、データ保存を中断します。" & vbCr & "ご迷惑をおかけして申し訳ございません。"}, Messages)
+                   CloseAll()
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub FileWithSomeKeysLeavesTheOtherBoxes()
         Ui.Run(Sub()
                    Dim path = IO.Path.Combine(NewFolder(), "part.sik")
