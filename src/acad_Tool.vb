@@ -381,12 +381,13 @@ Module acad_Tool
 
                 If slcName = "コマンド" Or slcName = "ｺﾏﾝﾄﾞ" Then
                     Call GetTextHist()
-                    nowMess = Strings.Right(TextHist, 10)
+                    ' The prompt is 10 characters long in full-width form and 12 in half-width form.
+                    nowMess = Strings.Right(TextHist, If(Strings.Right(TextHist, 12) = "ｵﾌﾞｼﾞｪｸﾄを選択:", 12, 10))
                     slcCancName = Strings.Right(TextHist, 7)
-                    ' These are the 6 characters before the last 10. "select" there means the
+                    ' These are the 6 characters before the prompt. "select" there means the
                     ' history ends with the prompt printed by the select command itself. At least
                     ' 6 characters of history are needed.
-                    slcSubName = Strings.Right(TextHist, 16).Substring(0, 6)
+                    slcSubName = Strings.Right(TextHist, Len(nowMess) + 6).Substring(0, 6)
 
                     If nowMess = "オブジェクトを選択:" Or nowMess = "ｵﾌﾞｼﾞｪｸﾄを選択:" Then
                         If slcSubName = "select" Then
@@ -505,12 +506,13 @@ Module acad_Tool
         Dim no As Single = 0
         Dim SECstart As Single = 0
         Dim TABstart As Single = 0
+        Dim CPYstart As Single = 0 'ReadList の先頭行
 
         While sr.Peek() > -1
             no += 1
             ReadLine = sr.ReadLine()
             ' Any line equal to Section or TABLE moves its start mark, whether it is a code or a
-            ' value line. A later match restarts the block.
+            ' value line. Once copying has begun, it goes on to the end mark.
             Select Case ReadLine
                 Case Section
                     SECstart = no
@@ -537,6 +539,8 @@ Module acad_Tool
                     If ReadLine = "ENDTAB" Then Exit While
                 End If
             End If
+            ' The file line of the first copied line; DataList counts its line numbers from there.
+            If CPYstart = 0 And ReadList <> "" Then CPYstart = no
 
         End While
 
@@ -584,7 +588,7 @@ Module acad_Tool
                 ' equals Symbo.
                 If symFlg = 1 And codeFlg = 2 Then
                     logCode += vbCr & dataNo
-                    DataList += (SECstart + no - 1) & "/" & dataNo & vbTab
+                    DataList += (CPYstart + no - 1) & "/" & dataNo & vbTab
 
                 End If
 

@@ -15,4 +15,11 @@ Public Class FetchTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub DxfValuesCarryTheirFileLines()
+        IO.File.WriteAllLines(IO.Path.Combine(ExeFolder, "MK_Autofile.dxf"), {"  0", "SECTION", "  2", "TABLES", "  0", "TABLE", "  2", "LAYER", "  0", "LAYER", "  2", "WALL", "  0", "ENDTAB"})
+        Assert.Equal(vbTab & "2/" & vbCr & "WALL", acad_Tool.DxfExtract2("TABLES", "LAYER", "LAYER", "2"))
+        Assert.Equal("12/WALL" & vbTab, acad_Tool.DataList)
+    End Sub
+
 End Class
