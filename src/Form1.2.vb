@@ -53,7 +53,7 @@ Partial Friend Class Form1
 
         ' Only Cancel stops the update. OK, and any other result, lets the data be applied to the
         ' formula in Text13.
-        If MsgBox("データを計算式に反映します。よろしいですか？", vbOKCancel Or vbQuestion Or vbCritical) <> vbCancel Then
+        If MsgBox("データを計算式に反映します。よろしいですか？", vbOKCancel Or vbQuestion) <> vbCancel Then
             susiki.データ入力()
         End If
 
@@ -68,7 +68,7 @@ Partial Friend Class Form1
 
         ' The digit count comes from Combo7, and the change applies to all data, not just the
         ' current formula.
-        If MsgBox("全データの表示桁数を変更します。よろしいですか？", vbOKCancel Or vbQuestion Or vbCritical) <> vbCancel Then
+        If MsgBox("全データの表示桁数を変更します。よろしいですか？", vbOKCancel Or vbQuestion) <> vbCancel Then
             Call Acad_Func.丸め()
         End If
 
@@ -175,7 +175,7 @@ Partial Friend Class Form1
         ' These seven fields are cleared together. The input values in Text14 and the names in
         ' Text23 are left alone here and are handled by Command30.
         If MsgBox("「基本式・計算式・答え・単位」をクリアします。" & vbCr & "よろしいですか？" _
-                    , vbOKCancel Or vbQuestion Or vbCritical) <> vbCancel Then
+                    , vbOKCancel Or vbQuestion) <> vbCancel Then
             Text1.Text = ""
             Text2.Text = ""
             Text3.Text = ""
@@ -204,7 +204,7 @@ Partial Friend Class Form1
             Exit Sub
         ElseIf Check13.CheckState = System.Windows.Forms.CheckState.Unchecked And Check14.CheckState = System.Windows.Forms.CheckState.Checked Then
             Dim Msg As Object
-            Msg = MsgBox("すべての入力データをクリアします。よろしいですか？", vbOKCancel Or vbQuestion Or vbCritical)
+            Msg = MsgBox("すべての入力データをクリアします。よろしいですか？", vbOKCancel Or vbQuestion)
             If Msg = vbCancel Then
                 Exit Sub
             End If
@@ -221,7 +221,7 @@ Partial Friend Class Form1
             Text14(9).Text = ""
         ElseIf Check13.CheckState = System.Windows.Forms.CheckState.Checked And Check14.CheckState = System.Windows.Forms.CheckState.Unchecked Then
             Dim Msg As Object
-            Msg = MsgBox("すべての名称をクリアします。よろしいですか？", vbOKCancel Or vbQuestion Or vbCritical)
+            Msg = MsgBox("すべての名称をクリアします。よろしいですか？", vbOKCancel Or vbQuestion)
             If Msg = vbCancel Then
                 Exit Sub
             End If
@@ -238,7 +238,7 @@ Partial Friend Class Form1
             Text23(9).Text = ""
         ElseIf Check13.CheckState = System.Windows.Forms.CheckState.Checked And Check14.CheckState = System.Windows.Forms.CheckState.Checked Then
             Dim Msg As Object
-            Msg = MsgBox("すべての「名称」と「入力データ」をクリアします。" & vbCr & "よろしいですか？", vbOKCancel Or vbQuestion Or vbCritical)
+            Msg = MsgBox("すべての「名称」と「入力データ」をクリアします。" & vbCr & "よろしいですか？", vbOKCancel Or vbQuestion)
             If Msg = vbCancel Then
                 Exit Sub
             End If

@@ -121,7 +121,7 @@ Partial Friend Class Form1
 			Text2.Text = 作図文字(Text1.Text)
 			Text1.Focus()
 			Exit Sub
-		ElseIf IsNumeric(Text7_text) = False OrElse Text7_text < 0 Then
+		ElseIf IsNumeric(Text7_text) = False OrElse Text7_text < 0 OrElse Text7_text > 15 Then
 			MsgBox("丸める値は正の数値を入力してください。")
 			Exit Sub
 		End If
@@ -247,11 +247,11 @@ Partial Friend Class Form1
 			Dim j As Integer
 			For j = 0 To Text14.Length - 1
 				If Text14(j).Equals(eventSender) Then num2 = CShort(j)
-				If num2 = 9 Then
-					num2 = -1
-				End If
-				Text14(num2 + 1).Focus()
 			Next j
+			If num2 = 9 Then
+				num2 = -1
+			End If
+			Text14(num2 + 1).Focus()
 		End If
 	End Sub
 	
@@ -291,11 +291,11 @@ Partial Friend Class Form1
 			Dim j As Integer
 			For j = 0 To Text23.Length - 1
 				If Text23(j).Equals(eventSender) Then num2 = CShort(j)
-				If num2 = 9 Then
-					num2 = -1
-				End If
-				Text23(num2 + 1).Focus()
 			Next j
+			If num2 = 9 Then
+				num2 = -1
+			End If
+			Text23(num2 + 1).Focus()
 		End If
 	End Sub
 	
