@@ -2,10 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Runtime.InteropServices
-Imports LT_CALC2.Module_check
-Imports LT_CALC2.Module_ini
 Imports LT_CALC2.susiki
-Imports LT_CALC2.Module_shori
 Partial Friend Class Form1
 	Inherits System.Windows.Forms.Form
 	
