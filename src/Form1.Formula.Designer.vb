@@ -55,7 +55,7 @@ Partial Class Form1
     Friend WithEvents 小カッコ As System.Windows.Forms.Button
     Friend WithEvents 中カッコ As System.Windows.Forms.Button
     Friend WithEvents 大カッコ As System.Windows.Forms.Button
-    Friend WithEvents クリア As System.Windows.Forms.Button
+    Friend WithEvents スラッシュ As System.Windows.Forms.Button
     Friend WithEvents Command1 As System.Windows.Forms.Button
     Friend WithEvents コサイン As System.Windows.Forms.Button
     Friend WithEvents Command7 As System.Windows.Forms.Button

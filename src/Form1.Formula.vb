@@ -373,7 +373,7 @@ Partial Friend Class Form1
 	''' <summary>
 	''' Inserts "/" at the caret of the active box, the same way as the other operator buttons.
 	''' </summary>
-	Private Sub クリア_Click(sender As Object, e As EventArgs) Handles クリア.Click
+	Private Sub スラッシュ_Click(sender As Object, e As EventArgs) Handles スラッシュ.Click
 		If Check4.CheckState = System.Windows.Forms.CheckState.Checked Then
 			Text13.SelectedText = "/"
 			Text13.Focus()

@@ -148,7 +148,7 @@ Partial Class Form1
         Me.割る = New System.Windows.Forms.Button()
         Me.ルート = New System.Windows.Forms.Button()
         Me.パイ = New System.Windows.Forms.Button()
-        Me.クリア = New System.Windows.Forms.Button()
+        Me.スラッシュ = New System.Windows.Forms.Button()
         Me.Command1 = New System.Windows.Forms.Button()
         Me.コサイン = New System.Windows.Forms.Button()
         Me.Command7 = New System.Windows.Forms.Button()
@@ -2159,7 +2159,7 @@ Partial Class Form1
         Me.Frame1.Controls.Add(Me.小カッコ)
         Me.Frame1.Controls.Add(Me.中カッコ)
         Me.Frame1.Controls.Add(Me.大カッコ)
-        Me.Frame1.Controls.Add(Me.クリア)
+        Me.Frame1.Controls.Add(Me.スラッシュ)
         Me.Frame1.Controls.Add(Me.Command1)
         Me.Frame1.Controls.Add(Me.コサイン)
         Me.Frame1.Controls.Add(Me.Command7)
@@ -2258,19 +2258,19 @@ Partial Class Form1
         Me.パイ.Text = "π"
         Me.パイ.UseVisualStyleBackColor = False
         '
-        'クリア
+        'スラッシュ
         '
-        Me.クリア.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
-        Me.クリア.Cursor = System.Windows.Forms.Cursors.Default
-        Me.クリア.Font = New System.Drawing.Font("ＭＳ ゴシック", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.クリア.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.クリア.Location = New System.Drawing.Point(198, 32)
-        Me.クリア.Name = "クリア"
-        Me.クリア.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.クリア.Size = New System.Drawing.Size(40, 30)
-        Me.クリア.TabIndex = 13
-        Me.クリア.Text = "/"
-        Me.クリア.UseVisualStyleBackColor = False
+        Me.スラッシュ.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me.スラッシュ.Cursor = System.Windows.Forms.Cursors.Default
+        Me.スラッシュ.Font = New System.Drawing.Font("ＭＳ ゴシック", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.スラッシュ.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.スラッシュ.Location = New System.Drawing.Point(198, 32)
+        Me.スラッシュ.Name = "スラッシュ"
+        Me.スラッシュ.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.スラッシュ.Size = New System.Drawing.Size(40, 30)
+        Me.スラッシュ.TabIndex = 13
+        Me.スラッシュ.Text = "/"
+        Me.スラッシュ.UseVisualStyleBackColor = False
         '
         'Command1
         '

@@ -9,7 +9,7 @@ Public Class KeyTests
         add(main.マイナス, "－", 0)
         add(main.かける, "×", 0)
         add(main.割る, "÷", 0)
-        add(main.クリア, "/", 0)
+        add(main.スラッシュ, "/", 0)
         add(main.ルート, "√()", 1)
         add(main.パイ, "π", 0)
         add(main.Command1, "sin(°)", 2)
