@@ -236,7 +236,6 @@ L11:
         Dim a(99)
         Dim ｻｲｽ開始 As String
         Dim b(99)
-        Dim ｻｲｽ終了 As String
         Do
             ｻｲｽ開始 = 次
             Dim ｻｲｽ無 As String
@@ -379,7 +378,6 @@ L11:
         Dim ix As Integer
         Dim ix2 As Integer '" を探す
         Dim ix1 As Integer '° を探す
-        Dim nom As String
         Dim dd As String
         Dim mm As String
         Dim myminus As Integer
@@ -431,10 +429,10 @@ L11:
     ''' 9. log is the natural logarithm, and int rounds down (int(-2.5) gives -3). An unknown name
     ''' returns 0 and consumes no token. A runtime error shows a message and returns 0.
     ''' </summary>
-    Public Function Func(ByRef str_Renamed As String) As Double
+    Public Function Func(ByRef 関数名 As String) As Double
         On Error GoTo L4
         Dim 被数 As Double
-        Select Case str_Renamed
+        Select Case 関数名
             Case "abs"
                 GetToken()
                 被数 = sub4(被数)
@@ -562,7 +560,6 @@ L4:     MsgBox("計算できません")
         '累乗
         Dim s1 As String
         s1 = s
-        Dim 次 As String
         Dim 初 As Integer
         Dim 終 As Integer
         Dim 無 As String
@@ -573,7 +570,6 @@ L4:     MsgBox("計算できません")
         Dim 乗 As Double
         Dim 導 As String
         Dim s2
-        Dim s3
         Dim aaa(99)
         Dim bbb(99)
         ' The loop ends only when no "^(" remains. The codes inserted below contain "^;" and "\S"
