@@ -106,31 +106,31 @@ Partial Friend Class Form1
 	'計算ボタン↓
 	Private Sub Command2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command2.Click
 		Dim 変換後 As Object
-		Dim Text7_text As Object
-		Text7_text = Combo1.Text
+		Dim 桁数 As Object
+		桁数 = Combo1.Text
 		If Text1.Text = "" Then Exit Sub
 		変換後 = Text1.Text
 		' With no rounding digits the result is shown unrounded and the method returns, so the
 		' Combo7 thousands formatting below only runs when a rounding value is given.
-		If Text7_text = "" Then
+		If 桁数 = "" Then
 			Text3.Text = 数式(変換後)
 			Text4.Text = Text3.Text
 			Text2.Text = 作図文字(Text1.Text)
 			Text1.Focus()
 			Exit Sub
-		ElseIf IsNumeric(Text7_text) = False OrElse Text7_text < 0 OrElse Text7_text > 15 Then
+		ElseIf IsNumeric(桁数) = False OrElse 桁数 < 0 OrElse 桁数 > 15 Then
 			MsgBox("丸める値は正の数値を入力してください。")
 			Exit Sub
 		End If
 		
 		'丸める
-		If Text7_text <> "" Then
+		If 桁数 <> "" Then
 			
 			'丸める
-			Text7_text = CDbl(Text7_text)
+			桁数 = CDbl(桁数)
 			' The digit count comes from a Double and is narrowed to an integer; Math.Round takes
 			' 0 to 15 digits. AwayFromZero turns 2.5 with 0 digits into 3, not 2.
-			Text3.Text = Math.Round(数式(変換後), Text7_text, MidpointRounding.AwayFromZero)
+			Text3.Text = Math.Round(数式(変換後), 桁数, MidpointRounding.AwayFromZero)
 			Text4.Text = Text3.Text
 			
 			Text2.Text = 作図文字(Text1.Text)
@@ -175,8 +175,7 @@ Partial Friend Class Form1
 					
 				End If
 			End If
-			Dim text As Object = Format(temp, CStr(temp2))
-			Text3.Text = CStr(text)
+			Text3.Text = Format(temp, CStr(temp2))
 			Text4.Text = Text3.Text
 			Text2.Text = 作図文字(Text1.Text)
 			Text1.Focus()
@@ -254,10 +253,9 @@ Partial Friend Class Form1
 	
 	'Text14でのキー押下
 	Private Sub Text14_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs)
-		Dim KeyCode, Shift As Integer
+		Dim KeyCode As Integer
 		Dim num2 As Short
 		KeyCode = eventArgs.KeyCode
-		Shift = eventArgs.KeyData \ &H10000
 		For j = 0 To Text14.Length - 1
 			If Text14(j).Equals(eventSender) Then num2 = CShort(j)
 		Next j
@@ -298,10 +296,9 @@ Partial Friend Class Form1
 	
 	'Text23でのキー押下
 	Private Sub Text23_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs)
-		Dim KeyCode, Shift As Integer
+		Dim KeyCode As Integer
 		Dim num2 As Short
 		KeyCode = eventArgs.KeyCode
-		Shift = eventArgs.KeyData \ &H10000
 		For j = 0 To Text23.Length - 1
 			If Text23(j).Equals(eventSender) Then num2 = CShort(j)
 		Next j
