@@ -103,7 +103,7 @@ Module Acad_Func
             '図面のデータを丸める
             With Form1
                 If Form2.Check2.CheckState = System.Windows.Forms.CheckState.Checked Then
-                    Dim Zeros As String, FormatM As String, i As Integer, Text As String
+                    Dim Zeros As String, FormatM As String, i As Integer
                     Dim tData As Object = CDbl(Data)
 
                     If .Check11.CheckState = System.Windows.Forms.CheckState.Checked Then
@@ -130,8 +130,7 @@ Module Acad_Func
                             FormatM = "#0"
                         End If
                     End If
-                    Text = Format(tData, FormatM)
-                    Data = Text
+                    Data = Format(tData, FormatM)
                     If .Check11.CheckState = System.Windows.Forms.CheckState.Unchecked Then
                         'カンマ区切り無し
                         Data = Replace(Data, ",", "")
@@ -421,7 +420,7 @@ ErrorHandler:
         Dim ii As Integer
         For ii = 0 To 9
             If Form1.Text14(ii).Text <> "" Then
-                Dim Zeros As String, FormatM As String, i As Integer, Text As String
+                Dim Zeros As String, FormatM As String, i As Integer
                 Dim tData As Object = CDbl(Form1.Text14(ii).Text)
 
                 If Form1.Check11.CheckState = System.Windows.Forms.CheckState.Checked Then
@@ -446,8 +445,7 @@ ErrorHandler:
                     End If
                 End If
 
-                Text = Format(tData, FormatM)
-                Form1.Text14(ii).Text = Text
+                Form1.Text14(ii).Text = Format(tData, FormatM)
             End If
         Next
     End Sub
