@@ -513,7 +513,7 @@ Partial Friend Class Form1
 	End Sub
 	
 	'下付き
-	Private Sub 下付き_Click_1(sender As Object, e As EventArgs) Handles 下付き.Click
+	Private Sub 下付き_Click(sender As Object, e As EventArgs) Handles 下付き.Click
 		Dim h As Object
 		If Check4.CheckState = System.Windows.Forms.CheckState.Checked Then
 			Text13.SelectedText = "_()"
